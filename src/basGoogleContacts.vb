@@ -2338,5 +2338,125 @@ Module basGoogleContacts
         ForGoogle = 4
     End Enum
 
+    ''' <summary>
+    ''' Loads every contact group into pobjGroupFeed.
+    ''' </summary>
+    Public Function GetGroup() As Boolean
+        pobjGroupFeed = pclsGC.GetList("contactGroups?pageSize=1000", "contactGroups")
+        Return pobjGroupFeed IsNot Nothing
+    End Function
+
+    ''' <summary>
+    ''' Loads every contact into pobjContactFeed.
+    ''' </summary>
+    Public Function GetContact() As Boolean
+        pobjContactFeed = pclsGC.GetList("people/me/connections?personFields=names,emailAddresses,phoneNumbers,addresses,biographies,memberships,metadata&pageSize=1000", "connections")
+        Return pobjContactFeed IsNot Nothing
+    End Function
+
+    'Google連絡先の件数(エラー時-1)
+    Public Function GetGoogleContactCount() As Integer
+        Return pclsGC.GetContactCount()
+    End Function
+
+    ''' <summary>
+    ''' The address of the account InitObjectNoMessage signed in and recorded; "" when none.
+    ''' </summary>
+    Public Function GetGoogleAccount() As String
+        Dim strAccount As String = ""
+        With pclsREG
+            .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
+            .SubKey = clsGoogleContacts.REGKEY_ACCOUNT
+            .GetValue("Account", "", strAccount)
+        End With
+        Return strAccount
+    End Function
+
+    ''' <summary>
+    ''' Maps a People API contact to a ContactParam with the fields CreateContact writes. IDs go
+    ''' through AddIDHttp, and each group membership gives a CPG titled from pobjGroupFeed.
+    ''' </summary>
+    Public Sub SetContactParam(ByVal Entry As JObject, ByRef Contact As ContactParam)
+        With Contact
+            .ID = pclsGC.AddIDHttp(CStr(Entry("resourceName")))
+            .FullName = pclsGC.GetFullName(Entry)
+            .KanaName = CStr(Entry.SelectToken("names[0].phoneticFullName"))
+            .MailAddress = CStr(Entry.SelectToken("emailAddresses[0].value"))
+            .MailAddress2 = CStr(Entry.SelectToken("emailAddresses[1].value"))
+            .MailAddress3 = CStr(Entry.SelectToken("emailAddresses[2].value"))
+            .PhoneNo = CStr(Entry.SelectToken("phoneNumbers[0].value"))
+            .PhoneNo2 = CStr(Entry.SelectToken("phoneNumbers[1].value"))
+            .PhoneNo3 = CStr(Entry.SelectToken("phoneNumbers[2].value"))
+            .Address = CStr(Entry.SelectToken("addresses[0].formattedValue"))
+            .Note = CStr(Entry.SelectToken("biographies[0].value"))
+            .UpDate = CStr(Entry.SelectToken("metadata.sources[0].updateTime"))
+            .Group = Nothing
+            For Each objGroupID As JToken In Entry.SelectTokens("memberships[*].contactGroupMembership.contactGroupResourceName")
+                Dim strGroupID As String = CStr(objGroupID)
+                Dim intCount As Integer = If(.Group Is Nothing, 0, .Group.Length)
+                ReDim Preserve .Group(intCount)
+                .Group(intCount).ID = pclsGC.AddIDHttp(strGroupID)
+                If pobjGroupFeed IsNot Nothing Then
+                    .Group(intCount).Title = CStr(pobjGroupFeed.FirstOrDefault(Function(g) CStr(g("resourceName")) = strGroupID)?("formattedName"))
+                End If
+            Next
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Rebuilds the address file from Google. With Backup an existing file is first copied to
+    ''' pstrDataFolder as name_yyyyMMddHHmmss.txt. Afterwards the file's write time and Google's
+    ''' state are saved where IsUpdate reads them.
+    ''' </summary>
+    Public Function RefreshAddressFile(ByVal Handle As Integer, ByVal BookNote3Template As Boolean, ByRef ErrorMessage As String, ByVal Backup As Boolean) As Boolean
+        'アドレス帳用ファイルをGoogle連絡先から作成する
+        ErrorMessage = ""
+        Dim strBuffer As String = ""
+        Dim dtGroup As DateTime = Nothing
+        Dim dtContact As DateTime = Nothing
+        Dim strGroupValue As String = ""
+        Dim strContactValue As String = ""
+
+        If Not (GetGroup() AndAlso GetContact() AndAlso pclsGC.GetGoogleLastDate(dtGroup, dtContact, strGroupValue, strContactValue)) Then
+            ErrorMessage = "Google連絡先の情報が取得できませんでした。"
+            Return False
+        End If
+        If Not MakeAddressFile(pobjGroupFeed, pobjContactFeed, BookNote3Template, strBuffer) Then
+            ErrorMessage = "アドレス帳用ファイルの内容が作成できませんでした。"
+            Return False
+        End If
+
+        Try
+            If Backup And pclsFS.CheckFile(pstrAddressFileName) Then
+                Dim strName As String = pclsFS.GetFileInfo(pstrAddressFileName, clsFileSystem.GFIII.Name)
+                strName = Mid(strName, 1, InStrRev(strName, ".txt") - 1) & "_" & Format(Now, "yyyyMMddHHmmss") & ".txt"
+                My.Computer.FileSystem.CopyFile(pstrAddressFileName, pstrDataFolder & "\" & strName, True)
+            End If
+        Catch ex As Exception
+            ErrorMessage = "アドレス帳用ファイルのバックアップに失敗しました。" & vbCrLf & ex.Message
+            Return False
+        End Try
+
+        If Not pclsFS.TextFileWrite(pstrAddressFileName, strBuffer, False, clsFileSystem.FILEENCODETYPE.UTF16) Then
+            ErrorMessage = "アドレス帳用ファイルが保存できませんでした。" & vbCrLf & pclsFS.ErrorMessage
+            Return False
+        End If
+
+        With pclsREG
+            .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
+            .SubKey = clsGoogleContacts.REGKEY_ACCOUNT & "\" & pstrActiveAccount
+            .SetValue("PrevAddresssFileUpdateTime", CDate(pclsFS.GetFileInfo(pstrAddressFileName, clsFileSystem.GFIII.LastWriteTime)).ToString("o"))
+            .SetValue("OldGroupUpdateTime", dtGroup.ToString("o"))
+            .SetValue("OldContactUpdateTime", dtContact.ToString("o"))
+            .SetValue("OldGroupUpdateID", strGroupValue)
+            .SetValue("OldContactUpdateID", strContactValue)
+        End With
+        Return True
+    End Function
+
+    'バックアップを取ってアドレス帳用ファイルを再作成する
+    Public Function ReMakeAddressFile(ByVal Handle As Integer, ByRef ErrorMessage As String) As Boolean
+        Return RefreshAddressFile(Handle, pbolBookNote3Template, ErrorMessage, True)
+    End Function
 
 End Module
