@@ -30,3 +30,67 @@ Public Class StartTests
         End Using
     End Sub
 End Class
+
+Public Class SetupTests
+    <Fact>
+    Public Sub SettingsOkSavesTheOptionsAndTheNextOpeningShowsThem()
+        Using env As New TestEnv()
+            pbolShowSetupFlg = False
+            TestEnv.WhenShown(Of SetupWin)(Sub(frm)
+                                               frm.ViewItemList2.SelectedIndex = 0
+                                               frm.GoogleSyncOpt.Checked = True
+                                               frm.GoogleSyncTimeOpt.Value = 30
+                                               frm.TKRunSyncOpt.Checked = True
+                                               frm.GroupSortOpt.Checked = True
+                                               frm.OkKey.PerformClick()
+                                           End Sub)
+            pfrmMainWin.ShowSetup()
+
+            Assert.Equal("1,0,3,4,5,6,7", TestEnv.GetConf("ViewItemOpt"))
+            Assert.Equal(30, TestEnv.GetConf("GoogleSyncTimeOpt"))
+            Assert.Equal(1, TestEnv.GetConf("TKRunSyncOpt"))
+            Assert.Equal("1,0,3,4,5,6,7", psttMainConfig.ViewItemOpt)
+            Assert.True(psttMainConfig.GroupSortOpt)
+            Assert.Equal(30 * 60000, pfrmMainWin.SyncTimer.Interval)
+            Assert.True(pfrmMainWin.SyncTimer.Enabled)
+            Assert.True(pfrmMainWin.TKTimer.Enabled)
+
+            LoadMainConfig()
+            Dim bolShown As Boolean = False
+            TestEnv.WhenShown(Of SetupWin)(Sub(frm)
+                                               bolShown = frm.ViewItemList2.SelectedIndex = 0 AndAlso frm.GoogleSyncOpt.Checked AndAlso
+                                                   frm.GoogleSyncTimeOpt.Value = 30 AndAlso frm.TKRunSyncOpt.Checked AndAlso frm.GroupSortOpt.Checked
+                                               frm.CancelKey.PerformClick()
+                                           End Sub)
+            pfrmMainWin.ShowSetup()
+            Assert.True(bolShown)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AutoStartMakesAndRemovesTheStartupShortcut()
+        Using env As New TestEnv()
+            pbolShowSetupFlg = False
+            TestEnv.WhenShown(Of SetupWin)(Sub(frm)
+                                               frm.StartUpOpt.Checked = True
+                                               frm.StartUpSyncOpt.Checked = True
+                                               frm.OkKey.PerformClick()
+                                           End Sub)
+            pfrmMainWin.ShowSetup()
+            Dim strLink As String = CStr(TestEnv.GetConf("StartupPath"))
+            Assert.EndsWith("raltelio.lnk", strLink)
+            Dim strShortcut As String = IO.File.ReadAllText(strLink.Replace("\", "/"))
+            Assert.Contains("raltelio.exe", strShortcut)
+            Assert.Contains("Arguments=/s", strShortcut)
+            Assert.Equal(1, psttMainConfig.StartUpSyncOpt)
+
+            TestEnv.WhenShown(Of SetupWin)(Sub(frm)
+                                               frm.StartUpOpt.Checked = False
+                                               frm.OkKey.PerformClick()
+                                           End Sub)
+            pfrmMainWin.ShowSetup()
+            Assert.False(IO.File.Exists(strLink.Replace("\", "/")))
+            Assert.Null(TestEnv.GetConf("StartupPath"))
+        End Using
+    End Sub
+End Class
