@@ -1,0 +1,138 @@
+''' <summary>
+''' The address file: built from Google, synced both ways, restored from a backup, previewed.
+''' </summary>
+Public Class AddressFileTests
+    Private Shared Function ReadFile(Optional ByVal Path As String = Nothing) As String
+        Return IO.File.ReadAllText(If(Path, pstrAddressFileName))
+    End Function
+
+    ''' <summary>
+    ''' Rewrites the file a second later than it was written, as a user's edit comes.
+    ''' </summary>
+    Private Shared Sub EditFile(ByVal Edit As Func(Of String, String))
+        Threading.Thread.Sleep(1100)
+        pclsFS.TextFileWrite(pstrAddressFileName, Edit(ReadFile()), False, clsFileSystem.FILEENCODETYPE.UTF16)
+    End Sub
+
+    Private Shared Function Names() As List(Of String)
+        Assert.True(GetContact())
+        Return pobjContactFeed.Cast(Of JObject).Select(Function(p) pclsGC.GetFullName(p)).ToList
+    End Function
+
+    Private Shared Function Line(ByVal Name As String, Optional ByVal Text As String = Nothing) As String
+        Return Split(If(Text, ReadFile()), vbCrLf).First(Function(l) l.StartsWith(Name & ","))
+    End Function
+
+    Private Shared Sub SignInAndBuild()
+        GoogleStub.SignIn()
+        Dim strError As String = ""
+        Assert.True(RefreshAddressFile(0, pbolBookNote3Template, strError, False))
+    End Sub
+
+    <Fact>
+    Public Sub SignInThenRefreshWritesTheFile()
+        Using env As New TestEnv(Conf:={"ViewItemOpt", "4,1,0,2,3,5,7"}), google As New GoogleStub()
+            SignInAndBuild()
+            Dim arrLines() As String = Split(ReadFile(), vbCrLf)
+            Assert.Equal("G0 アドレス帳", arrLines(0))
+            Assert.StartsWith("Ken Mori,ken@example.com,", arrLines(1))
+            Assert.Equal("G1 Family" & vbTab & vbTab & "https://people.googleapis.com/v1/contactGroups/aa01", arrLines(2))
+            Dim arrAoi() As String = Split(arrLines(3), ",")
+            Assert.Equal({"Aoi Kato", "aoi@example.com", "03-1000-0001", "かとう あおい", "", "Sister"}, {arrAoi(0), arrAoi(1), arrAoi(3), arrAoi(4), arrAoi(5), arrAoi(6)})
+            Assert.StartsWith("https://people.googleapis.com/v1/people/", arrAoi(11))
+            Assert.Equal("G1 Club" & vbTab & vbTab & "https://people.googleapis.com/v1/contactGroups/bb02", arrLines(4))
+            Assert.StartsWith("G1 System Group: My Contacts" & vbTab, arrLines(5))
+            Assert.Equal(2, arrLines.Skip(6).Count(Function(l) l <> ""))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SyncNowPushesTheFileAndTakesGooglesChanges()
+        Using env As New TestEnv(), google As New GoogleStub()
+            SignInAndBuild()
+            EditFile(Function(text) text.Replace("G1 Club" & vbTab, "Nao Ueda,nao@example.com,,,,,,,,,," & vbCrLf & "G1 Club" & vbTab) &
+                                    "G1 Team" & vbCrLf & "Mika Sato,mika@example.com" & vbCrLf)
+            Assert.True(Synchronized())
+
+            Dim objNao As JObject = pobjContactFeed.Cast(Of JObject).First(Function(p) pclsGC.GetFullName(p) = "Nao Ueda")
+            Assert.Contains("contactGroups/aa01", objNao("memberships").ToString)
+            Dim strTeam As String = Split(ReadFile(), vbCrLf).First(Function(l) l.StartsWith("G1 Team" & vbTab))
+            Dim strTeamID As String = pclsGC.DeleteIDHttp(strTeam.Split(vbTab(0))(2))
+            Assert.StartsWith("contactGroups/", strTeamID)
+            Dim objMika As JObject = pobjContactFeed.Cast(Of JObject).First(Function(p) pclsGC.GetFullName(p) = "Mika Sato")
+            Assert.Contains(strTeamID, objMika("memberships").ToString)
+            Assert.EndsWith(CStr(objNao("resourceName")), Line("Nao Ueda"))
+            Assert.EndsWith(CStr(objMika("resourceName")), Line("Mika Sato"))
+
+            Dim objAoi As JObject = pobjContactFeed.Cast(Of JObject).First(Function(p) pclsGC.GetFullName(p) = "Aoi Kato")
+            Threading.Thread.Sleep(1100)
+            Assert.NotNull(pclsGC.UpdateContact(CStr(objAoi("resourceName")), Nothing, Nothing, "aoi.new@example.com", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing))
+            Assert.True(Synchronized())
+            Assert.StartsWith("Aoi Kato,aoi.new@example.com,", Line("Aoi Kato"))
+
+            Dim strBefore As String = ReadFile()
+            Dim dtBefore As Date = IO.File.GetLastWriteTime(pstrAddressFileName)
+            Threading.Thread.Sleep(1100)
+            Assert.True(Synchronized())
+            Assert.Equal(strBefore, ReadFile())
+            Assert.Equal(dtBefore, IO.File.GetLastWriteTime(pstrAddressFileName))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RestoreFromABackupUndoesGooglesChanges()
+        Using env As New TestEnv(), google As New GoogleStub()
+            SignInAndBuild()
+            Threading.Thread.Sleep(1100)
+            Assert.True(ReMakeAddressFile(0, ""))
+            Dim strBackup As String = IO.Directory.GetFiles(pstrDataFolder, "ExtAdrBook_*.txt").Single
+
+            Dim objAoi As JObject = pobjContactFeed.Cast(Of JObject).First(Function(p) pclsGC.GetFullName(p) = "Aoi Kato")
+            Assert.True(DeleteContacts(CStr(objAoi("resourceName"))))
+            Assert.NotNull(pclsGC.CreateContact("Sora Ono", "", "sora@example.com", Nothing, Nothing, "", Nothing, Nothing, "", ""))
+            Threading.Thread.Sleep(1100)
+
+            Assert.True(RestoreGoogleContacts(strBackup))
+            Assert.True(Update2())
+            Dim lstNames As List(Of String) = Names()
+            Assert.Contains("Aoi Kato", lstNames)
+            Assert.DoesNotContain("Sora Ono", lstNames)
+            Assert.DoesNotContain("Sora Ono", ReadFile())
+            Assert.NotEqual(CStr(objAoi("resourceName")), CStr(pobjContactFeed.Cast(Of JObject).First(Function(p) pclsGC.GetFullName(p) = "Aoi Kato")("resourceName")))
+            Assert.EndsWith(pclsGC.DeleteIDHttp(Split(Line("Aoi Kato"), ",")(11)), Line("Aoi Kato"))
+            Assert.False(IO.File.Exists(pstrOrgDataFilename))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PreviewListsGroupsAndTheirRows()
+        Using env As New TestEnv(), google As New GoogleStub()
+            SignInAndBuild()
+            Using frmPreview As New PreViewWin With {.Filename = pstrAddressFileName}
+                frmPreview.Show()
+                Dim objRoot As TreeNode = frmPreview.TreeView.Nodes(0)
+                Assert.Equal({"Family", "Club", "System Group: My Contacts"}, objRoot.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                Assert.Equal({"Ken Mori"}, frmPreview.ListView.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                frmPreview.TreeView.SelectedNode = objRoot.Nodes(0)
+                Assert.Equal({"Aoi Kato"}, frmPreview.ListView.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                Assert.Equal("aoi@example.com", frmPreview.ListView.Items(0).SubItems(1).Text)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ALineWithoutNameAndMailFailsTheSync()
+        Using env As New TestEnv(), google As New GoogleStub()
+            SignInAndBuild()
+            Dim dtGroup, dtContact As Date
+            Dim strGroup As String = "", strContact As String = ""
+            Assert.True(pclsGC.GetGoogleLastDate(dtGroup, dtContact, strGroup, strContact))
+            EditFile(Function(text) text & ",,,,,,,03-0000-0000,,,," & vbCrLf)
+            Assert.False(Synchronized())
+            Dim dtGroup2, dtContact2 As Date
+            Dim strGroup2 As String = "", strContact2 As String = ""
+            Assert.True(pclsGC.GetGoogleLastDate(dtGroup2, dtContact2, strGroup2, strContact2))
+            Assert.Equal({strGroup, strContact, dtContact.ToString("o")}, {strGroup2, strContact2, dtContact2.ToString("o")})
+        End Using
+    End Sub
+End Class
