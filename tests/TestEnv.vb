@@ -60,6 +60,8 @@ Public Class TestEnv
             pfrmMainWin.Dispose()
             pfrmMainWin = Nothing
         End If
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Evdeza", False)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Hidemaruo", False)
         Try
             IO.Directory.Delete(Root, True)
         Catch ex As Exception
