@@ -2350,7 +2350,7 @@ Module basGoogleContacts
     ''' Loads every contact into pobjContactFeed.
     ''' </summary>
     Public Function GetContact() As Boolean
-        pobjContactFeed = pclsGC.GetList("people/me/connections?personFields=names,emailAddresses,phoneNumbers,addresses,biographies,memberships,metadata&pageSize=1000", "connections")
+        pobjContactFeed = pclsGC.GetList("people/me/connections?personFields=" & clsGoogleContacts.PERSON_FIELDS & "&pageSize=1000", "connections")
         Return pobjContactFeed IsNot Nothing
     End Function
 

@@ -3,7 +3,6 @@ Option Explicit On
 
 Imports System.Net.Http
 Imports System.Threading
-Imports System.Threading.Tasks
 Imports Google.Apis.Auth.OAuth2
 Imports Google.Apis.Auth.OAuth2.Flows
 Imports Google.Apis.Util.Store
@@ -19,7 +18,7 @@ Public Class clsGoogleContacts
     Private Const SCOPE As String = "https://www.googleapis.com/auth/contacts"
     Private Const USER_ID As String = "user"
     Private Const ID_PREFIX As String = "https://people.googleapis.com/v1/"
-    Private Const PERSON_FIELDS As String = "names,emailAddresses,phoneNumbers,addresses,biographies,memberships,metadata"
+    Public Const PERSON_FIELDS As String = "names,emailAddresses,phoneNumbers,addresses,biographies,memberships,metadata"
     Private Const MY_CONTACTS As String = "contactGroups/myContacts"
     Public Const REGKEY_ACCOUNT As String = "Software\Evdeza\raltelio\GoogleAccount"
 
