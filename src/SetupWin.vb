@@ -91,7 +91,7 @@ Public Class SetupWin
             If Result Then
                 strMsg = ""
                 If psttMainConfig.EnglishModeOpt Then
-                    strMsg &= "Access to google contacts failed."
+                    strMsg &= "Access to google contacts succeeded."
                     strMsg &= vbCrLf
                     strMsg &= pstrMyName & " will stay resident at task tray when you boot windows."
                     strMsg &= vbCrLf
@@ -949,7 +949,7 @@ Public Class SetupWin
             r.Top = My.Computer.Screen.WorkingArea.Top
             r.Left = My.Computer.Screen.WorkingArea.Left
             r.Right = My.Computer.Screen.WorkingArea.Right
-            r.Bottom = My.Computer.Screen.WorkingArea.Right
+            r.Bottom = My.Computer.Screen.WorkingArea.Bottom
 
         Else
             GetWindowRect(ParentHandle, r)

@@ -33,8 +33,14 @@ Public Class GoogleStub
         pstrActiveAccount = GetGoogleAccount()
     End Sub
 
+    ''' <summary>
+    ''' Stops the stand-in; a second call does nothing.
+    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        mobjProcess.Kill()
-        mobjProcess.Dispose()
+        Try
+            mobjProcess.Kill()
+            mobjProcess.Dispose()
+        Catch ex As Exception
+        End Try
     End Sub
 End Class

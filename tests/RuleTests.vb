@@ -66,8 +66,7 @@ Public Class RuleTests
 
     <Fact>
     Public Sub IsUpdateTellsAChangedFileAndAFailedCheck()
-        Using env As New TestEnv()
-            Dim google As New GoogleStub()
+        Using env As New TestEnv(), google As New GoogleStub()
             GoogleStub.SignIn()
             Dim strError As String = ""
             Assert.True(RefreshAddressFile(0, False, strError, False))
