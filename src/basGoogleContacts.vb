@@ -2417,10 +2417,12 @@ Module basGoogleContacts
         Dim strGroupValue As String = ""
         Dim strContactValue As String = ""
 
-        If Not (GetGroup() AndAlso GetContact() AndAlso pclsGC.GetGoogleLastDate(dtGroup, dtContact, strGroupValue, strContactValue)) Then
+        If Not (GetGroup() AndAlso GetContact()) Then
             ErrorMessage = "Google連絡先の情報が取得できませんでした。"
             Return False
         End If
+        ' The markers describe the very state the file is built from.
+        pclsGC.GetGoogleLastDate(pobjGroupFeed, pobjContactFeed, dtGroup, dtContact, strGroupValue, strContactValue)
         If Not MakeAddressFile(pobjGroupFeed, pobjContactFeed, BookNote3Template, strBuffer) Then
             ErrorMessage = "アドレス帳用ファイルの内容が作成できませんでした。"
             Return False

@@ -318,12 +318,19 @@ Public Class clsGoogleContacts
         Dim arrGroups As JArray = GetList("contactGroups?pageSize=1000", "contactGroups")
         Dim arrContacts As JArray = GetList("people/me/connections?personFields=metadata&pageSize=1000", "connections")
         If arrGroups Is Nothing Or arrContacts Is Nothing Then Return False
-        GroupDate = LastDate(arrGroups, "metadata.updateTime")
-        ContactDate = LastDate(arrContacts, "metadata.sources[*].updateTime")
-        GroupValue = NamesValue(arrGroups)
-        ContactValue = NamesValue(arrContacts)
+        GetGoogleLastDate(arrGroups, arrContacts, GroupDate, ContactDate, GroupValue, ContactValue)
         Return True
     End Function
+
+    ''' <summary>
+    ''' The same values for groups and contacts already fetched.
+    ''' </summary>
+    Public Sub GetGoogleLastDate(ByVal Groups As JArray, ByVal Contacts As JArray, ByRef GroupDate As DateTime, ByRef ContactDate As DateTime, ByRef GroupValue As String, ByRef ContactValue As String)
+        GroupDate = LastDate(Groups, "metadata.updateTime")
+        ContactDate = LastDate(Contacts, "metadata.sources[*].updateTime")
+        GroupValue = NamesValue(Groups)
+        ContactValue = NamesValue(Contacts)
+    End Sub
 
     Private Function LastDate(ByVal Items As JArray, ByVal Path As String) As DateTime
         Dim dtResult As DateTime = Nothing
