@@ -1337,9 +1337,9 @@ Module basGoogleContacts
 
                             ' A contact whose group was created in this run still has an empty
                             ' group ID. It takes the ID from Groups at index No, which
-                            ' SyncGroupFunction ADD has just filled. Group(0) always exists for
-                            ' parsed contacts.
-                            If Contacts(intCounter).Group(0).ID = "" And Contacts(intCounter).Group(0).No <> 0 Then
+                            ' SyncGroupFunction ADD has just filled. A contact under G0 has an
+                            ' empty group title. Group(0) always exists for parsed contacts.
+                            If Contacts(intCounter).Group(0).ID = "" And Contacts(intCounter).Group(0).Title <> "" Then
                                 Contacts(intCounter).Group(0).ID = Groups(Contacts(intCounter).Group(0).No).ID
                             End If
 
@@ -2122,7 +2122,8 @@ Module basGoogleContacts
 
     ''' <summary>
     ''' At least a name or a mail address is required. Only the first group is sent to Google. The
-    ''' group feed is loaded first if it is not yet present.
+    ''' group feed is loaded first if it is not yet present. On success NewContact takes the
+    ''' created contact's ID and update time.
     ''' </summary>
     Public Function CreateContacts(ByRef NewContact As ContactParam) As Boolean
         '新規連絡先の追加
@@ -2149,7 +2150,10 @@ Module basGoogleContacts
             strID = NewContact.Group(0).ID
         End If
 
-        If pclsGC.CreateContact(NewContact.FullName, NewContact.KanaName, NewContact.MailAddress, NewContact.MailAddress2, NewContact.MailAddress3, NewContact.PhoneNo, NewContact.PhoneNo2, NewContact.PhoneNo3, NewContact.Address, strID) IsNot Nothing Then
+        Dim objContact As JObject = pclsGC.CreateContact(NewContact.FullName, NewContact.KanaName, NewContact.MailAddress, NewContact.MailAddress2, NewContact.MailAddress3, NewContact.PhoneNo, NewContact.PhoneNo2, NewContact.PhoneNo3, NewContact.Address, strID)
+        If objContact IsNot Nothing Then
+            NewContact.ID = pclsGC.AddIDHttp(CStr(objContact("resourceName")))
+            NewContact.UpDate = CStr(objContact.SelectToken("metadata.sources[0].updateTime"))
             Return True
         End If
 

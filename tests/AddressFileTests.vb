@@ -50,8 +50,9 @@ Public Class AddressFileTests
     Public Sub SyncNowPushesTheFileAndTakesGooglesChanges()
         Using env As New TestEnv(), google As New GoogleStub()
             SignInAndBuild()
-            EditFile(Function(text) text.Replace("G1 Club" & vbTab, "Nao Ueda,nao@example.com,,,,,,,,,," & vbCrLf & "G1 Club" & vbTab) &
-                                    "G1 Team" & vbCrLf & "Mika Sato,mika@example.com" & vbCrLf)
+            ' Team, a new group, is the file's first G1 line.
+            EditFile(Function(text) text.Replace("G1 Club" & vbTab, "Nao Ueda,nao@example.com,,,,,,,,,," & vbCrLf & "G1 Club" & vbTab).
+                                    Replace("G1 Family" & vbTab, "G1 Team" & vbCrLf & "Mika Sato,mika@example.com" & vbCrLf & "G1 Family" & vbTab))
             Assert.True(Synchronized())
 
             Dim objNao As JObject = pobjContactFeed.Cast(Of JObject).First(Function(p) pclsGC.GetFullName(p) = "Nao Ueda")
@@ -76,6 +77,33 @@ Public Class AddressFileTests
             Assert.True(Synchronized())
             Assert.Equal(strBefore, ReadFile())
             Assert.Equal(dtBefore, IO.File.GetLastWriteTime(pstrAddressFileName))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CancelledSyncKeepsTheNewIDsSoTheNextCreatesOnlyTheRest()
+        Using env As New TestEnv(), google As New GoogleStub()
+            SignInAndBuild()
+            Dim arrNew() As String = Enumerable.Range(1, 20).Select(Function(i) "New" & i).ToArray
+            EditFile(Function(text) text & String.Concat(arrNew.Select(Function(n) n & "," & n & "@example.com,,,,,,,,,," & vbCrLf)))
+            Dim intStart As Integer = GetGoogleContactCount()
+            ' The timer ticks only in the sync's own DoEvents; the user cancels once five are created.
+            Using objTimer As New Timer With {.Interval = 1}
+                AddHandler objTimer.Tick, Sub()
+                                              If GetGoogleContactCount() < intStart + 5 Then Exit Sub
+                                              objTimer.Stop()
+                                              pfrmMainWin.CancelMenu.PerformClick()
+                                          End Sub
+                objTimer.Start()
+                Assert.False(Synchronized())
+            End Using
+            Assert.Same(pfrmMainWin.PopupMenu, pfrmMainWin.NotifyIcon.ContextMenuStrip)
+            Dim lstCreated As List(Of String) = Names().Where(Function(n) arrNew.Contains(n)).OrderBy(Function(n) n).ToList
+            Assert.InRange(lstCreated.Count, 5, 19)
+            Assert.Equal(arrNew.Where(Function(n) Split(Line(n), ",")(11) <> "").OrderBy(Function(n) n), lstCreated)
+
+            Assert.True(Synchronized())
+            Assert.Equal(arrNew.OrderBy(Function(n) n), Names().Where(Function(n) arrNew.Contains(n)).OrderBy(Function(n) n))
         End Using
     End Sub
 

@@ -68,6 +68,37 @@ Public Class SetupTests
     End Sub
 
     <Fact>
+    Public Sub ErrorLogOptionsLogTheSyncsRequestsOrNothing()
+        Using env As New TestEnv(), google As New GoogleStub()
+            pbolShowSetupFlg = False
+            Dim strFolder As String = IO.Path.Combine(env.Root, "log")
+            Dim strLog As String = IO.Path.Combine(strFolder, "raltelio.err")
+            TestEnv.WhenShown(Of SetupWin)(Sub(frm)
+                                               frm.InfoErrorLogOpt.Checked = True
+                                               frm.HttpLogOpt.Checked = True
+                                               frm.InfoErrorLogFolder.Text = strFolder
+                                               frm.OkKey.PerformClick()
+                                           End Sub)
+            pfrmMainWin.ShowSetup()
+            GoogleStub.SignIn()
+            Assert.True(Synchronized())
+            Dim arrLines() As String = IO.File.ReadAllLines(strLog)
+            Assert.All(arrLines, Sub(l) Assert.Matches("^\d{4}/\d\d/\d\d \d\d:\d\d:\d\d ", l))
+            Assert.Contains(arrLines, Function(l) l.Contains(" GET " & google.Url & "/v1/people/me/connections"))
+
+            TestEnv.WhenShown(Of SetupWin)(Sub(frm)
+                                               frm.InfoErrorLogOpt.Checked = False
+                                               frm.HttpLogOpt.Checked = False
+                                               frm.OkKey.PerformClick()
+                                           End Sub)
+            pfrmMainWin.ShowSetup()
+            IO.File.Delete(strLog)
+            Assert.True(Synchronized())
+            Assert.False(IO.File.Exists(strLog))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AutoStartMakesAndRemovesTheStartupShortcut()
         Using env As New TestEnv()
             pbolShowSetupFlg = False
