@@ -116,10 +116,10 @@ Partial Public Class PreViewWin
                         tnBuf = tnBuf2.Nodes.Add(strBuf, strName2, 1, 1)
                     Else
                         Do
-                            ' A node's Name holds its whole header line, so Mid from 2 through Val
-                            ' gives its level. ROOT ("OOT") and book keys give 0, which is below
+                            ' A node's Name holds its whole header line, so its second character
+                            ' gives its level. ROOT ("O") and book keys give 0, which is below
                             ' any group level, so climbing always stops at a book or at ROOT.
-                            preLine = Val(Mid(tnBuf.Name, 2))
+                            preLine = Val(Mid(tnBuf.Name, 2, 1))
                             If preLine = Line Then
                                 '今と同じレベルを見つけたとき
                                 tnBuf = tnBuf.Parent
@@ -227,9 +227,10 @@ Partial Public Class PreViewWin
                 If Me.marrAddBuf(i) <> "" Then
                     strCol = Nothing
                     strCol = Split(Me.marrAddBuf(i), ",")
-                    ' A line with no comma gives one field and is skipped. A full row needs at
-                    ' least 12 fields, indices 0 to 11.
+                    ' A line with no comma gives one field and is skipped. A shorter row is
+                    ' padded to 12 fields, indices 0 to 11, the missing ones blank.
                     If strCol.Length <> 1 Then
+                        If strCol.Length < 12 Then ReDim Preserve strCol(11)
                         'EXCELのデータの時は1カラム目が空
                         tvBuf = Me.ListView.Items.Add(strCol(0))
                         tvBuf.SubItems.Add(ConvTKSPChar(CONVTKSP_MODE.DECODE, strCol(1)))
@@ -257,6 +258,7 @@ Partial Public Class PreViewWin
                         strCol = Nothing
                         strCol = Split(Me.marrAddBuf(i), ",")
                         If strCol.Length <> 1 Then
+                            If strCol.Length < 12 Then ReDim Preserve strCol(11)
                             'EXCELのデータの時は1カラム目が空
                             tvBuf = Me.ListView.Items.Add(strCol(0))
                             tvBuf.SubItems.Add(ConvTKSPChar(CONVTKSP_MODE.DECODE, strCol(1)))
@@ -285,17 +287,20 @@ Partial Public Class PreViewWin
                         strCol = Nothing
                         strCol = Split(Me.marrAddBuf(i), ",")
                         If strCol.Length <> 1 Then
+                            If strCol.Length < 3 Then ReDim Preserve strCol(2)
                             'EXCELのデータの時は1カラム目が空
                             tvBuf = Me.ListView.Items.Add(strCol(0))
                             tvBuf.SubItems.Add(ConvTKSPChar(CONVTKSP_MODE.DECODE, strCol(1)))
                             tvBuf.SubItems.Add(ConvTKSPChar(CONVTKSP_MODE.DECODE, strCol(2)))
                             If strCol.Length > 3 Then
+                                If strCol.Length < 7 Then ReDim Preserve strCol(6)
                                 tvBuf.SubItems.Add(ConvTKSPChar(CONVTKSP_MODE.DECODE, strCol(3)))
                                 tvBuf.SubItems.Add(ConvTKSPChar(CONVTKSP_MODE.DECODE, strCol(4)))
                                 tvBuf.SubItems.Add(ConvTKSPChar(CONVTKSP_MODE.DECODE, strCol(5)))
-                                ' A row with 4 to 7 fields gets five blank cells. It still reads
-                                ' field 6, so it needs exactly 7 fields.
+                                ' A row with 4 to 7 fields, padded to 7, gets five blank cells and
+                                ' its field 6. A longer row is padded to 12 fields.
                                 If strCol.Length > 7 Then
+                                    If strCol.Length < 12 Then ReDim Preserve strCol(11)
                                     tvBuf.SubItems.Add(ConvTKSPChar(CONVTKSP_MODE.DECODE, strCol(7)))
                                     tvBuf.SubItems.Add(ConvTKSPChar(CONVTKSP_MODE.DECODE, strCol(8)))
                                     tvBuf.SubItems.Add(ConvTKSPChar(CONVTKSP_MODE.DECODE, strCol(9)))

@@ -566,10 +566,15 @@ Module basGoogleContacts
         '戻す
 
         Dim ntEncode As System.Text.Encoding = pclsFS.CheckFileCode(TargetFileName)
+        If ntEncode Is Nothing Then
+            ntEncode = System.Text.Encoding.GetEncoding(932)
+        End If
         Dim strORG_BUF As String = pclsFS.TextFileReadAll(TargetFileName, ntEncode.CodePage)
 
         Dim intDummy = 0
         SetFileContactParam(TargetFileName, CP_TEMP, CPG_TEMP, intDummy)
+        If CP_TEMP Is Nothing Then CP_TEMP = {}
+        If CPG_TEMP Is Nothing Then CPG_TEMP = {}
 
         '現在の情報取得及び一覧化
         Dim bolResult As Boolean = GetGroup()
@@ -588,8 +593,8 @@ Module basGoogleContacts
         Dim strSaveBuffer As String = ""
 
         ' The current Google state is rendered by the same writer as the address file and saved to
-        ' a randomly named file in pstrDataFolder. This lets SetFileContactParam parse both sides
-        ' the same way.
+        ' a randomly named file in pstrDataFolder, deleted once parsed. This lets
+        ' SetFileContactParam parse both sides the same way.
         bolResult = MakeAddressFile(pobjGroupFeed, pobjContactFeed, pbolBookNote3Template, strSaveBuffer)
 
         If bolResult = False Then
@@ -607,6 +612,9 @@ Module basGoogleContacts
         Dim CPG_GOOGLE() As CPG = Nothing
         intDummy = 0
         SetFileContactParam(strSaveFilename, CP_GOOGLE, CPG_GOOGLE, intDummy)
+        pclsFS.DeleteFile(strSaveFilename, clsFileSystem.FILEDELETEMODE.NoMessage)
+        If CP_GOOGLE Is Nothing Then CP_GOOGLE = {}
+        If CPG_GOOGLE Is Nothing Then CPG_GOOGLE = {}
 
         ''戻すデータとそれにより作成された保存データを比較
 
@@ -694,10 +702,11 @@ Module basGoogleContacts
                 '見つからなかった
                 Dim intKPos As Integer = InStr(1, CP_TEMP(Counter01).Source, CP_TEMP(Counter01).ID, vbTextCompare)
                 ' A contact Google no longer has loses its ID here and is created again on the
-                ' next sync.
+                ' next sync. Only its first line is cut, so it is created once, in its first group.
                 NextID = Mid(CP_TEMP(Counter01).Source, 1, intKPos - 1)
 
-                strORG_BUF = strORG_BUF.Replace(CP_TEMP(Counter01).Source, NextID)
+                intKPos = InStr(1, strORG_BUF, CP_TEMP(Counter01).Source, vbBinaryCompare)
+                strORG_BUF = Mid(strORG_BUF, 1, intKPos - 1) & NextID & Mid(strORG_BUF, intKPos + Len(CP_TEMP(Counter01).Source))
             End If
         Next
         ' Contacts found only on Google go to the delete list.
@@ -724,8 +733,8 @@ Module basGoogleContacts
 
     End Function
     ''' <summary>
-    ''' Returns True only when ID matches a group in pobjGroupFeed whose groupType is not
-    ''' SYSTEM_CONTACT_GROUP. System groups and IDs missing from the feed give False. Both sides
+    ''' Returns True only when ID matches a group in pobjGroupFeed whose groupType is
+    ''' SYSTEM_CONTACT_GROUP. User groups and IDs missing from the feed give False. Both sides
     ''' pass through AddIDHttp before comparing. pobjGroupFeed must already be loaded.
     ''' </summary>
     Private Function IsSystemGroup(ID As String) As Boolean
@@ -737,9 +746,9 @@ Module basGoogleContacts
             resourceName = pclsGC.AddIDHttp(resourceName)
             If resourceName = ID Then
                 If CStr(entry("groupType")) = "SYSTEM_CONTACT_GROUP" Then
-                    retval = False
-                Else
                     retval = True
+                Else
+                    retval = False
                 End If
                 Exit For
             End If
@@ -1393,6 +1402,10 @@ Module basGoogleContacts
                             '更新を行う
 
                             If Mid(Contacts(intCounter).ID, 1, 5) = "HTTPS" Then '変更あり
+                                ' As in ADD, a group created in this run gives its new ID.
+                                If Contacts(intCounter).Group(0).ID = "" And Contacts(intCounter).Group(0).Title <> "" Then
+                                    Contacts(intCounter).Group(0).ID = Groups(Contacts(intCounter).Group(0).No).ID
+                                End If
                                 SetInfoWinMessage("Google連絡先の更新中...", ToolTipIcon.Info, False)
                                 If Not UpdateContacts2(Contacts(intCounter)) Then
                                     Return False
@@ -1565,6 +1578,11 @@ Module basGoogleContacts
                                             End If
                                         End If
                                 End Select
+                            End If
+                            ' An empty ID after the tabs, as RestoreGoogleContacts leaves a group
+                            ' that Google no longer has, also marks the group to be created.
+                            If Groups(GroupCounter).ID = "" And Groups(GroupCounter).Title <> "" And ((Not UpDateFlg) And 1) <> 0 Then
+                                UpDateFlg = UpDateFlg Xor 1
                             End If
 
                             strGLastValue = Groups(GroupCounter).Title

@@ -349,7 +349,7 @@ Public Class clsFileSystem
             index = 1
 
             For Each tempWord In My.Computer.FileSystem.GetDirectories(ParentFolder)
-                ReDim Preserve ret(index)
+                ReDim Preserve ret(index - 1)
                 ret(index - 1) = tempWord
                 index += 1
             Next
@@ -375,7 +375,7 @@ Public Class clsFileSystem
 
             ' FileExt is a wildcard pattern such as "*.txt", and only the top level is searched.
             For Each tempWord In My.Computer.FileSystem.GetFiles(ParentFolder, FileIO.SearchOption.SearchTopLevelOnly, FileExt)
-                ReDim Preserve ret(index)
+                ReDim Preserve ret(index - 1)
                 ret(index - 1) = tempWord
                 index += 1
             Next
@@ -399,6 +399,7 @@ Public Class clsFileSystem
         Dim checkarr As Byte() = {}
 
         checkarr = My.Computer.FileSystem.ReadAllBytes(Filename)
+        If Err.Number <> 0 Then Return Nothing
 
         Return GetCode(checkarr)
     End Function
@@ -455,7 +456,7 @@ Public Class clsFileSystem
 
         My.Computer.FileSystem.CopyFile(orgname, newname, OverWriteFlg)
 
-        If CheckFile(newname) = True Then
+        If Err.Number = 0 And CheckFile(newname) = True Then
             Return True
         Else
             Return False
@@ -464,7 +465,7 @@ Public Class clsFileSystem
     Private Declare Function MoveFileEx Lib "kernel32" Alias "MoveFileExA" _
         (ByVal lpExistingFileName As String, _
          ByVal lpNewFileName As String, _
-         ByVal dwFlags As Long) As Long
+         ByVal dwFlags As Integer) As Integer
 
     Private Const MOVEFILE_COPY_ALLOWED As Integer = &H2 '別ボリュームへの移動時はコピー
     Private Const MOVEFILE_DELAY_UNTIL_REBOOT As Integer = &H4 '再起動時削除
@@ -497,7 +498,7 @@ Public Class clsFileSystem
         Dim newname As String = Nothing
         ret = MoveFileEx(Filename, newname, MOVEFILE_DELAY_UNTIL_REBOOT)
 
-        If ret = 0 Then
+        If ret <> 0 Then
             ret2 = True
         Else
             ret2 = False
@@ -666,7 +667,7 @@ L0:
 
         My.Computer.FileSystem.CopyFile(orgname, newname, OverWriteFlg)
 
-        If CheckFile(newname) = True Then
+        If Err.Number = 0 And CheckFile(newname) = True Then
             Return True
         Else
             Return False

@@ -23,6 +23,11 @@ Public Class AddressFileTests
         Return Split(If(Text, ReadFile()), vbCrLf).First(Function(l) l.StartsWith(Name & ","))
     End Function
 
+    Private Shared Function GroupNames() As List(Of String)
+        Assert.True(GetGroup())
+        Return pobjGroupFeed.Cast(Of JObject).Select(Function(g) CStr(g("name"))).ToList
+    End Function
+
     Private Shared Sub SignInAndBuild()
         GoogleStub.SignIn()
         Dim strError As String = ""
@@ -110,7 +115,9 @@ Public Class AddressFileTests
     <Fact>
     Public Sub RestoreFromABackupUndoesGooglesChanges()
         Using env As New TestEnv(), google As New GoogleStub()
-            SignInAndBuild()
+            GoogleStub.SignIn()
+            Dim strRin As String = CStr(pclsGC.CreateContact("Rin Abe", "", "rin@example.com", Nothing, Nothing, "", Nothing, Nothing, "", "contactGroups/bb02")("resourceName"))
+            Assert.True(RefreshAddressFile(0, pbolBookNote3Template, "", False))
             Threading.Thread.Sleep(1100)
             Assert.True(ReMakeAddressFile(0, ""))
             Dim strBackup As String = IO.Directory.GetFiles(pstrDataFolder, "ExtAdrBook_*.txt").Single
@@ -118,17 +125,44 @@ Public Class AddressFileTests
             Dim objAoi As JObject = pobjContactFeed.Cast(Of JObject).First(Function(p) pclsGC.GetFullName(p) = "Aoi Kato")
             Assert.True(DeleteContacts(CStr(objAoi("resourceName"))))
             Assert.NotNull(pclsGC.CreateContact("Sora Ono", "", "sora@example.com", Nothing, Nothing, "", Nothing, Nothing, "", ""))
+            Assert.True(DeleteGroup("contactGroups/bb02"))
+            Assert.NotNull(pclsGC.CreateGroup("Extra"))
             Threading.Thread.Sleep(1100)
 
             Assert.True(RestoreGoogleContacts(strBackup))
             Assert.True(Update2())
+            Dim lstGroups As List(Of String) = GroupNames()
+            Assert.DoesNotContain("Extra", lstGroups)
+            Dim strClub As String = CStr(pobjGroupFeed.Cast(Of JObject).Single(Function(g) CStr(g("name")) = "Club")("resourceName"))
+            Assert.Contains(strClub, pclsGC.Retrieve(strRin)("memberships").ToString)
             Dim lstNames As List(Of String) = Names()
-            Assert.Contains("Aoi Kato", lstNames)
+            Assert.Single(lstNames, "Aoi Kato")
             Assert.DoesNotContain("Sora Ono", lstNames)
             Assert.DoesNotContain("Sora Ono", ReadFile())
             Assert.NotEqual(CStr(objAoi("resourceName")), CStr(pobjContactFeed.Cast(Of JObject).First(Function(p) pclsGC.GetFullName(p) = "Aoi Kato")("resourceName")))
             Assert.EndsWith(pclsGC.DeleteIDHttp(Split(Line("Aoi Kato"), ",")(11)), Line("Aoi Kato"))
             Assert.False(IO.File.Exists(pstrOrgDataFilename))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RestoreTakesABackupInShiftJISOrWithoutGroups()
+        Using env As New TestEnv(), google As New GoogleStub()
+            SignInAndBuild()
+            Dim strBackup As String = IO.Path.Combine(pstrDataFolder.Replace("\", "/"), "ExtAdrBook_20261201000000.txt")
+            ' A book line's marker character leaves CheckFileCode unable to tell the encoding.
+            IO.File.WriteAllText(strBackup, ReadFile() & "G0 " & ChrW(2) & "Sub" & vbTab & "sub.txt" & vbTab & vbCrLf, Text.Encoding.GetEncoding(932))
+            Threading.Thread.Sleep(1100)
+            Assert.True(RestoreGoogleContacts(strBackup))
+            Assert.Contains("G1 Family" & vbTab & vbTab & "HTTPs://", ReadFile())
+            Assert.True(Update2())
+
+            IO.File.WriteAllText(strBackup, "G0 アドレス帳" & vbCrLf & Line("Ken Mori") & vbCrLf, Text.Encoding.Unicode)
+            Threading.Thread.Sleep(1100)
+            Assert.True(RestoreGoogleContacts(strBackup))
+            Assert.True(Update2())
+            Assert.Equal({"Ken Mori"}, Names())
+            Assert.DoesNotContain("Family", GroupNames())
         End Using
     End Sub
 
@@ -144,6 +178,30 @@ Public Class AddressFileTests
                 frmPreview.TreeView.SelectedNode = objRoot.Nodes(0)
                 Assert.Equal({"Aoi Kato"}, frmPreview.ListView.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
                 Assert.Equal("aoi@example.com", frmPreview.ListView.Items(0).SubItems(1).Text)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PreviewTakesShortRowsNestedGroupsAndABook()
+        Using env As New TestEnv()
+            pclsFS.TextFileWrite(pstrAddressFileName, String.Join(vbCrLf, "G0 アドレス帳", "Ken Mori,ken@example.com", "Sora Ono,sora@example.com",
+                "G1 2024 Trip" & vbTab & vbTab & "t1", "G2 Day1" & vbTab & vbTab & "d1", "Aoi Kato,aoi@example.com,,k3,k4",
+                "Mika Sato,mika@example.com,,,,,note,m7,m8", "Nao Ueda,nao@example.com", "G0 " & ChrW(2) & "Sub" & vbTab & "sub.txt" & vbTab) & vbCrLf,
+                False, clsFileSystem.FILEENCODETYPE.UTF16)
+            IO.File.WriteAllText(IO.Path.Combine(pclsTK.HomeDir, "sub.txt"), "Yui Abe,yui@example.com" & vbCrLf & "Ren Ito,ren@example.com" & vbCrLf)
+            Using frmPreview As New PreViewWin With {.Filename = pstrAddressFileName}
+                frmPreview.Show()
+                Dim Rows As Func(Of String()) = Function() frmPreview.ListView.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray
+                Assert.Equal({"Ken Mori", "Sora Ono"}, Rows())
+                Dim objTrip As TreeNode = frmPreview.TreeView.Nodes(0).Nodes(0)
+                Assert.Equal("Day1", objTrip.Nodes.Cast(Of TreeNode).Single.Text)
+                frmPreview.TreeView.SelectedNode = objTrip.Nodes(0)
+                Assert.Equal({"Aoi Kato", "Mika Sato", "Nao Ueda"}, Rows())
+                Assert.Equal("k4", frmPreview.ListView.Items(0).SubItems(4).Text)
+                Assert.Equal({"m7", "note"}, {frmPreview.ListView.Items(1).SubItems(6).Text, frmPreview.ListView.Items(1).SubItems(11).Text})
+                frmPreview.TreeView.SelectedNode = frmPreview.TreeView.Nodes(1)
+                Assert.Equal({"Yui Abe", "Ren Ito"}, Rows())
             End Using
         End Using
     End Sub

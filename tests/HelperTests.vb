@@ -40,6 +40,29 @@ Public Class HelperTests
     End Sub
 
     <Fact>
+    Public Sub FileSystemListsAndCopiesTellWhatHappened()
+        Dim objFS As New clsFileSystem
+        Dim strDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "raltelio-fs-" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(strDir, "sub"))
+        Try
+            IO.File.WriteAllText(IO.Path.Combine(strDir, "a.txt"), "new")
+            IO.File.WriteAllText(IO.Path.Combine(strDir, "b.txt"), "old")
+            Assert.Equal({"a.txt", "b.txt"}, objFS.GetFileList(strDir, "*.txt").Select(Function(f) IO.Path.GetFileName(f)).OrderBy(Function(f) f))
+            Assert.Equal({"sub"}, objFS.GetFolderList(strDir).Select(Function(f) IO.Path.GetFileName(f)))
+
+            Assert.False(objFS.CopyFile2("a.txt", "b.txt", strDir, False))
+            IO.File.Copy(IO.Path.Combine(strDir, "b.txt"), IO.Path.Combine(strDir, "sub", "a.txt"))
+            Assert.False(objFS.CopyFile("a.txt", strDir, IO.Path.Combine(strDir, "sub"), False))
+            Assert.True(objFS.CopyFile2("a.txt", "c.txt", strDir, False))
+
+            ' Without kernel32 the reboot delete cannot be scheduled.
+            Assert.False(objFS.DeleteFileForReboot(IO.Path.Combine(strDir, "a.txt")))
+        Finally
+            IO.Directory.Delete(strDir, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RestoreWinListsBackupsNewestFirst()
         Using env As New TestEnv()
             Dim arrNames() As String = {"ExtAdrBook_20261101090000.txt", "ExtAdrBook_20261215080000.txt", "ExtAdrBook_20261130230000.txt", "Other_20261231000000.txt"}
