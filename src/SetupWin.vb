@@ -56,7 +56,7 @@ Public Class SetupWin
         ' the order of Nodes.Add in Load.
         With pclsREG
             .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-            .SubKey = "Software\Evdeza\raltelio\Conf"
+            .SubKey = REGKEY_CONF
             .SetValue("SWAP", SetupTree.SelectedNode.Index)
         End With
 
@@ -189,7 +189,7 @@ Public Class SetupWin
         strHold &= ViewItemList7.SelectedIndex
         With pclsREG
             .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-            .SubKey = "Software\Evdeza\raltelio\Conf"
+            .SubKey = REGKEY_CONF
             .SetValue("ViewItemOpt", strHold)
             ' This comparison must run before ViewItemOpt is overwritten below. Assigning first
             ' would make bolUpdate always False.
@@ -387,7 +387,7 @@ Public Class SetupWin
                 psttMainConfig.StartUpSyncOpt = 0
                 With pclsREG
                     .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-                    .SubKey = "Software\Evdeza\raltelio\Conf"
+                    .SubKey = REGKEY_CONF
                     .DeleteKey("StartUpOpt")
                     .DeleteKey("StartUpSyncOpt")
                 End With
@@ -398,13 +398,13 @@ Public Class SetupWin
             End If
             With pclsREG
                 .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-                .SubKey = "Software\Evdeza\raltelio\Conf"
+                .SubKey = REGKEY_CONF
                 .SetValue("StartupPath", strStartupLnk)
             End With
         Else
             With pclsREG
                 .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-                .SubKey = "Software\Evdeza\raltelio\Conf"
+                .SubKey = REGKEY_CONF
                 .GetValue("StartupPath", "", strStartupLnk)
             End With
             ' Without a saved StartupPath the default location is tried: the Startup folder, the
@@ -429,7 +429,7 @@ Public Class SetupWin
                     End If
                     With pclsREG
                         .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-                        .SubKey = "Software\Evdeza\raltelio\Conf"
+                        .SubKey = REGKEY_CONF
                         .DeleteKey("StartupPath")
                     End With
                 End If
@@ -766,7 +766,7 @@ Public Class SetupWin
         Dim iSelect As Integer = 0
         With pclsREG
             .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-            .SubKey = "Software\Evdeza\raltelio\Conf"
+            .SubKey = REGKEY_CONF
             ' Defaults to node 0 when nothing was saved.
             .GetValue("SWAP", 0, iSelect)
         End With
@@ -1039,10 +1039,7 @@ Public Class SetupWin
                 With pclsREG
                     .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
                     .SubKey = "Software\Evdeza\raltelio"
-                    ' The Replace leaves the relative name "GoogleAccount", which DeleteSubKey
-                    ' takes under the SubKey set above.
-                    .DeleteSubKey("Software\Evdeza\raltelio\GoogleAccount".Replace( _
-                        "Software\Evdeza\raltelio\", ""))
+                    .DeleteSubKey("GoogleAccount")
                     pstrActiveAccount = ""
                     GoogleAccount.Text = ""
                 End With
@@ -1169,7 +1166,7 @@ Public Class SetupWin
                     pstrMyName) Then
                 With pclsREG
                     .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-                    .SubKey = "Software\Evdeza\raltelio\Conf"
+                    .SubKey = REGKEY_CONF
                     .SetValue("ViewItemOpt", strHold)
                     psttMainConfig.ViewItemOpt = strHold
                 End With
@@ -1178,11 +1175,11 @@ Public Class SetupWin
 
         RefreshAddressFile(CType(Me.Handle, Integer), pbolBookNote3Template, strError, True)
         ' A non-empty strError is shown instead of the success message, which appears only if
-        ' ExtAdrBook.txt exists in pclsTK.HomeDir.
+        ' the address file exists.
         If strError <> "" Then
             MsgBox(strError, MsgBoxStyle.Information, pstrMyName)
         Else
-            If pclsFS.CheckFile(pclsTK.HomeDir & "\ExtAdrBook.txt") Then
+            If pclsFS.CheckFile(pstrAddressFileName) Then
                 strMessage = ""
                 strMessage &= "　" & "Googleの連絡先情報を取得して、"
                 strMessage &= "秀丸メールの外部アドレス帳として登録可能なファイル形式で保存しました。" _

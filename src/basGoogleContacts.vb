@@ -799,7 +799,7 @@ Module basGoogleContacts
         Dim intFlg As Integer = 0
         With pclsREG
             .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-            .SubKey = "Software\Evdeza\raltelio\Conf"
+            .SubKey = REGKEY_CONF
 
             .GetValue("WorkingFlg", 0, intFlg)
             If intFlg = 0 Then
@@ -819,7 +819,7 @@ Module basGoogleContacts
         If ClearFlg = True Then
             With pclsREG
                 .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-                .SubKey = "Software\Evdeza\raltelio\Conf"
+                .SubKey = REGKEY_CONF
                 .DeleteKey("WorkingFlg")
 
 
@@ -835,7 +835,7 @@ Module basGoogleContacts
         Else
             With pclsREG
                 .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-                .SubKey = "Software\Evdeza\raltelio\Conf"
+                .SubKey = REGKEY_CONF
 
                 ' WorkingFlg in HKCU is a nesting counter. Every Mode=True call adds 1, and every
                 ' Mode=False call removes 1.
@@ -1951,7 +1951,7 @@ Module basGoogleContacts
                 '前回起動時の情報取得
                 With pclsREG
                     .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-                    .SubKey = "Software\Evdeza\raltelio\GoogleAccount\" & pstrActiveAccount
+                    .SubKey = clsGoogleContacts.REGKEY_ACCOUNT & "\" & pstrActiveAccount
                     Try
                         Dim strDate As String = Nothing
                         .GetValue("PrevAddresssFileUpdateTime", Nothing, strDate)
@@ -2002,7 +2002,7 @@ Module basGoogleContacts
                 '前回起動時の情報取得
                 With pclsREG
                     .HKEY = clsRegistory.REGTOPKEY.HKEY_CURRENT_USER
-                    .SubKey = "Software\Evdeza\raltelio\GoogleAccount\" & pstrActiveAccount
+                    .SubKey = clsGoogleContacts.REGKEY_ACCOUNT & "\" & pstrActiveAccount
                     Try
                         Dim strDate As String = Nothing
                         .GetValue("OldGroupUpdateTime", Nothing, strDate)
