@@ -50,7 +50,7 @@ Module basGoogleContacts
             Dim ntEncode As System.Text.Encoding = pclsFS.CheckFileCode(TargetFileName)
             If ntEncode Is Nothing Then
                 ' Code page 932 is used when CheckFileCode cannot tell the encoding.
-                ntEncode = System.Text.Encoding.GetEncoding(932)
+                ntEncode = System.Text.Encoding.GetEncoding(clsFileSystem.FILEENCODETYPE.SHIFTJIS)
             End If
 
             arrstrData = Split(pclsFS.TextFileReadAll(TargetFileName, ntEncode.CodePage), vbCrLf).ToArray
@@ -567,7 +567,7 @@ Module basGoogleContacts
 
         Dim ntEncode As System.Text.Encoding = pclsFS.CheckFileCode(TargetFileName)
         If ntEncode Is Nothing Then
-            ntEncode = System.Text.Encoding.GetEncoding(932)
+            ntEncode = System.Text.Encoding.GetEncoding(clsFileSystem.FILEENCODETYPE.SHIFTJIS)
         End If
         Dim strORG_BUF As String = pclsFS.TextFileReadAll(TargetFileName, ntEncode.CodePage)
 
@@ -1014,7 +1014,7 @@ Module basGoogleContacts
         '連絡先削除
         Dim ntEncode As System.Text.Encoding = pclsFS.CheckFileCode(pstrOrgDataFilename)
         If ntEncode Is Nothing Then
-            ntEncode = System.Text.Encoding.GetEncoding(932)
+            ntEncode = System.Text.Encoding.GetEncoding(clsFileSystem.FILEENCODETYPE.SHIFTJIS)
         End If
         Dim tmp As String
 
@@ -1252,7 +1252,7 @@ Module basGoogleContacts
             If pclsFS.CheckFile(pstrAddressFileName) = False Then Exit Sub
             Dim ntEncode As System.Text.Encoding = pclsFS.CheckFileCode(pstrAddressFileName)
             If ntEncode Is Nothing Then
-                ntEncode = System.Text.Encoding.GetEncoding(932)
+                ntEncode = System.Text.Encoding.GetEncoding(clsFileSystem.FILEENCODETYPE.SHIFTJIS)
             End If
 
             Dim strLinePacket As String = pclsFS.TextFileReadAll(pstrAddressFileName, ntEncode.CodePage)
@@ -1480,7 +1480,7 @@ Module basGoogleContacts
             Groups = Nothing
             Dim ntEncode As System.Text.Encoding = pclsFS.CheckFileCode(TargetFileName)
             If ntEncode Is Nothing Then
-                ntEncode = System.Text.Encoding.GetEncoding(932)
+                ntEncode = System.Text.Encoding.GetEncoding(clsFileSystem.FILEENCODETYPE.SHIFTJIS)
             End If
 
             Dim arrstrData() As String

@@ -952,18 +952,18 @@ L0:
                 If nextb >= 128 Then
                     Return Encoding.ASCII
                 ElseIf length - 2 > i AndAlso nextb = &H24 AndAlso byts(i + 2) = &H40 Then
-                    Return Encoding.GetEncoding(50220) '$@
+                    Return Encoding.GetEncoding(FILEENCODETYPE.JIS) '$@
                 ElseIf length - 2 > i AndAlso nextb = &H24 AndAlso byts(i + 2) = &H42 Then
-                    Return Encoding.GetEncoding(50220) '$B
+                    Return Encoding.GetEncoding(FILEENCODETYPE.JIS) '$B
                 ElseIf length - 5 > i AndAlso nextb = &H26 AndAlso byts(i + 2) = &H40 AndAlso
                     byts(i + 3) = &H1B AndAlso byts(i + 4) = &H24 AndAlso byts(i + 5) = &H42 Then
-                    Return Encoding.GetEncoding(50220) '&@ESC$B
+                    Return Encoding.GetEncoding(FILEENCODETYPE.JIS) '&@ESC$B
                 ElseIf length - 3 > i AndAlso nextb = &H24 AndAlso byts(i + 2) = &H28 AndAlso byts(i + 3) = &H44 Then
-                    Return Encoding.GetEncoding(50220)
+                    Return Encoding.GetEncoding(FILEENCODETYPE.JIS)
                 ElseIf (length - 2 > i AndAlso nextb = &H28) AndAlso (byts(i + 2) = &H42 OrElse byts(i + 2) = &H4A) Then
-                    Return Encoding.GetEncoding(50220)
+                    Return Encoding.GetEncoding(FILEENCODETYPE.JIS)
                 ElseIf length - 2 > i AndAlso nextb = &H28 AndAlso byts(i + 2) = &H49 Then
-                    Return Encoding.GetEncoding(50220)
+                    Return Encoding.GetEncoding(FILEENCODETYPE.JIS)
                 End If
             End If
         Next
@@ -1030,15 +1030,15 @@ L0:
         ' Worked example: bytes E3 81 82 score UTF-8 3, Shift JIS 2 (E3 81 fits its lead and trail
         ' ranges) and EUC 0, so UTF-8 wins. Only a strict winner is chosen; ties go to Shift JIS.
         If euc_val > sjis_val AndAlso euc_val > utf8_val Then
-            Return Encoding.GetEncoding(51932)
+            Return Encoding.GetEncoding(FILEENCODETYPE.EUC)
         ElseIf sjis_val > euc_val AndAlso sjis_val > utf8_val Then
-            Return Encoding.GetEncoding(932)
+            Return Encoding.GetEncoding(FILEENCODETYPE.SHIFTJIS)
         ElseIf utf8_val > euc_val AndAlso utf8_val > sjis_val Then
             Return Encoding.UTF8 'utf8
         End If
 
         ' Pure ASCII text and an empty array both end here, since no scan scores anything.
-        Return Encoding.GetEncoding(932) 'sjis
+        Return Encoding.GetEncoding(FILEENCODETYPE.SHIFTJIS) 'sjis
     End Function
 
 End Class
