@@ -434,7 +434,7 @@ Public Class SetupWin
                     End With
                 End If
                 ' デフォルトの秀丸アドレス帳シンクロナイザがあったら消しておく
-                DeteleBadStartupIcon()
+                DeleteBadStartupIcon()
             End If
         End If
 
@@ -445,7 +445,7 @@ Public Class SetupWin
     '　引数：なし
     '  戻値：なし
     '==============================================================================
-    Private Sub DeteleBadStartupIcon()
+    Private Sub DeleteBadStartupIcon()
         ' Removes a shortcut with a fixed name from the Startup folder, independent of the file
         ' description SetStartupIcon uses. It is called only when auto start is off, and a failed
         ' delete is not reported.

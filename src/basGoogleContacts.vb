@@ -66,7 +66,7 @@ Module basGoogleContacts
 
             Dim intLineCounter As Integer = 0
             Dim intCntrValue As Integer = 0
-            Dim inFCDCounter As Integer = 0
+            Dim GroupCounter As Integer = 0
             Dim bolEndFlg As Boolean = False
 
             For intLineCounter = 0 To arrstrData.Length - 1 '連絡先及びグループ情報を分離し記載されている順に回る
@@ -84,42 +84,42 @@ Module basGoogleContacts
                             Dim intStart As Integer = 0 '先頭空白ポインタ
                             intStart = InStr(1, arrstrData(intLineCounter), " ", vbTextCompare)
                             strTemp = Mid(arrstrData(intLineCounter), intStart + 1)
-                            ReDim Preserve Groups(inFCDCounter)
+                            ReDim Preserve Groups(GroupCounter)
                             If InStr(1, strTemp, vbTab, vbTextCompare) = 0 Then 'タブなし=Ver4.0beta3以前の古い形式
                                 'グループ名のみ格納
-                                Groups(inFCDCounter).Title = ConvTKSPChar(CONVTKSP_MODE.DECODE, strTemp)
-                                Groups(inFCDCounter).ID = ""
-                                Groups(inFCDCounter).SortInfo = ""
-                                Groups(inFCDCounter).Source = arrstrData(intLineCounter)
+                                Groups(GroupCounter).Title = ConvTKSPChar(CONVTKSP_MODE.DECODE, strTemp)
+                                Groups(GroupCounter).ID = ""
+                                Groups(GroupCounter).SortInfo = ""
+                                Groups(GroupCounter).Source = arrstrData(intLineCounter)
 
                             Else '正しい形式
                                 'グループ名及びGoogleグループID/ソート用項目格納
                                 Dim arrstrGroups() As String = Split(strTemp, vbTab)
                                 Select Case arrstrGroups.Length
                                     Case 1
-                                        Groups(inFCDCounter).Title = ConvTKSPChar(CONVTKSP_MODE.DECODE, arrstrGroups(0))
-                                        Groups(inFCDCounter).ID = ""
-                                        Groups(inFCDCounter).SortInfo = ""
-                                        Groups(inFCDCounter).Source = arrstrData(intLineCounter)
+                                        Groups(GroupCounter).Title = ConvTKSPChar(CONVTKSP_MODE.DECODE, arrstrGroups(0))
+                                        Groups(GroupCounter).ID = ""
+                                        Groups(GroupCounter).SortInfo = ""
+                                        Groups(GroupCounter).Source = arrstrData(intLineCounter)
 
                                     Case 2
-                                        Groups(inFCDCounter).Title = ConvTKSPChar(CONVTKSP_MODE.DECODE, arrstrGroups(0))
-                                        Groups(inFCDCounter).ID = arrstrGroups(1)
-                                        Groups(inFCDCounter).SortInfo = arrstrGroups(1)
-                                        Groups(inFCDCounter).Source = arrstrData(intLineCounter)
+                                        Groups(GroupCounter).Title = ConvTKSPChar(CONVTKSP_MODE.DECODE, arrstrGroups(0))
+                                        Groups(GroupCounter).ID = arrstrGroups(1)
+                                        Groups(GroupCounter).SortInfo = arrstrGroups(1)
+                                        Groups(GroupCounter).Source = arrstrData(intLineCounter)
 
                                     Case 3
-                                        Groups(inFCDCounter).Title = ConvTKSPChar(CONVTKSP_MODE.DECODE, arrstrGroups(0))
-                                        Groups(inFCDCounter).ID = arrstrGroups(2)
-                                        Groups(inFCDCounter).SortInfo = arrstrGroups(1)
-                                        Groups(inFCDCounter).Source = arrstrData(intLineCounter)
+                                        Groups(GroupCounter).Title = ConvTKSPChar(CONVTKSP_MODE.DECODE, arrstrGroups(0))
+                                        Groups(GroupCounter).ID = arrstrGroups(2)
+                                        Groups(GroupCounter).SortInfo = arrstrGroups(1)
+                                        Groups(GroupCounter).Source = arrstrData(intLineCounter)
 
                                 End Select
                             End If
 
-                            strTemp = Groups(inFCDCounter).Title
-                            Dim G_ID As String = Groups(inFCDCounter).ID
-                            inFCDCounter = inFCDCounter + 1
+                            strTemp = Groups(GroupCounter).Title
+                            Dim G_ID As String = Groups(GroupCounter).ID
+                            GroupCounter = GroupCounter + 1
                             If G_ID = "" Then
                                 '2個目のグループチェック
                             End If
@@ -190,7 +190,7 @@ Module basGoogleContacts
             InfoErrorLog("MA(OK Group(" & Groups & "))")
 
 
-            Dim strGroupSystemHand() As String = New String(Groups) {}
+            Dim strGroupSystemID() As String = New String(Groups) {}
             Dim strGroupSystemTitle() As String = New String(Groups) {}
             Dim intSystemCounter As Integer = 0
 
@@ -217,7 +217,7 @@ Module basGoogleContacts
                     If groupName = "chatBuddies" Or groupName = "all" Or groupName = "blocked" Or groupName = "starred" Or groupName = "family" Or groupName = "coworkers" Or groupName = "friends" Then
                         Continue For
                     End If
-                    strGroupSystemHand(intSystemCounter) = resourceName
+                    strGroupSystemID(intSystemCounter) = resourceName
                     strGroupSystemTitle(intSystemCounter) = formattedName
                     intSystemCounter = intSystemCounter + 1
 
@@ -253,7 +253,7 @@ Module basGoogleContacts
             ' System groups are appended after sorting, so they always follow the user groups.
             If intSystemCounter Then
                 For i = 0 To intSystemCounter - 1
-                    strGroupID(intCounter) = strGroupSystemHand(i)
+                    strGroupID(intCounter) = strGroupSystemID(i)
                     strGroupTitle(intCounter) = strGroupSystemTitle(i)
                     intCounter = intCounter + 1
                 Next
@@ -364,8 +364,8 @@ Module basGoogleContacts
         '戻り:成功(True)失敗(False)
 
         Dim bolResult As Boolean = False
-        Dim bolFRS1 As Boolean = False
-        Dim bolFRS3 As Boolean = False
+        Dim bolFileSyncFlg As Boolean = False
+        Dim bolDeleteListFlg As Boolean = False
 
         CheckSyncFlg(True)
         InfoErrorLog("同期開始")
@@ -444,7 +444,7 @@ Module basGoogleContacts
                 End If
                 mbolSyncFlg = True '同期状況フラグ
 
-                bolFRS1 = True '処理後の再読み込みフラグ
+                bolFileSyncFlg = True '処理後の再読み込みフラグ
 
             ElseIf bolUpFlg = True And bolGoogleUpFlg = True Then '双方に変更あり
                 ' When both sides changed, the file's marked edits are pushed before the rebuild.
@@ -459,11 +459,11 @@ Module basGoogleContacts
                 End If
                 mbolSyncFlg = True '同期状況フラグ
 
-                bolFRS1 = True '処理後の再読み込みフラグ
+                bolFileSyncFlg = True '処理後の再読み込みフラグ
             End If
 
             ' A pending delete list is processed even when nothing else changed.
-            If bolFRS1 = False Then
+            If bolFileSyncFlg = False Then
                 If pclsFS.CheckFile(pstrOrgDataFilename) Then '前回更新情報あり
                     bolResult = SyncAddressFile()
                     If bolResult = False Then
@@ -473,7 +473,7 @@ Module basGoogleContacts
                         Exit Function
                     End If
                     mbolSyncFlg = True '同期状況フラグ
-                    bolFRS3 = True '処理後の再読み込みフラグ
+                    bolDeleteListFlg = True '処理後の再読み込みフラグ
                 End If
             End If
 
@@ -487,12 +487,12 @@ Module basGoogleContacts
             ' The file's write time before and after the rebuild decides whether the completion
             ' balloon appears. A rebuild that leaves the time unchanged shows nothing. Times are
             ' compared as strings.
-            Dim bolLastDay_A As DateTime = Nothing
-            Dim bolLastDay_G As DateTime = Nothing
+            Dim dtBeforeRebuild As DateTime = Nothing
+            Dim dtAfterRebuild As DateTime = Nothing
 
 
             If pclsFS.CheckFile(pstrAddressFileName) Then
-                bolLastDay_A = pclsFS.GetFileInfo(pstrAddressFileName, clsFileSystem.GFIII.LastWriteTime)
+                dtBeforeRebuild = pclsFS.GetFileInfo(pstrAddressFileName, clsFileSystem.GFIII.LastWriteTime)
 
             End If
 
@@ -515,17 +515,17 @@ Module basGoogleContacts
             End If
 
             If pclsFS.CheckFile(pstrAddressFileName) = True Then
-                bolLastDay_G = pclsFS.GetFileInfo(pstrAddressFileName, clsFileSystem.GFIII.LastWriteTime)
+                dtAfterRebuild = pclsFS.GetFileInfo(pstrAddressFileName, clsFileSystem.GFIII.LastWriteTime)
 
             End If
 
             pbolSilentMode = False '自動記録再開
             CheckSyncFlg(False, True)
             If bolResult = True Then
-                If bolFRS3 Then
+                If bolDeleteListFlg Then
                     ShowBalloonTip(1000, pstrMyName, "同期処理が終了しました。", ToolTipIcon.Info)
                 Else
-                    If bolLastDay_A.ToString <> bolLastDay_G.ToString Then
+                    If dtBeforeRebuild.ToString <> dtAfterRebuild.ToString Then
                         ShowBalloonTip(1000, pstrMyName, "同期処理が終了しました。", ToolTipIcon.Info)
                     End If
                 End If
@@ -1606,9 +1606,9 @@ Module basGoogleContacts
                         If arrstrLine Is Nothing Then
                         Else
                             If IsArray(arrstrLine) Then
-                                Dim strNIGDValue As String = ConvTKSPChar(CONVTKSP_MODE.DECODE, arrstrLine(11)) 'アドレス帳用ファイル形式によるGoogle Contact ID予約位置
+                                Dim strContactID As String = ConvTKSPChar(CONVTKSP_MODE.DECODE, arrstrLine(11)) 'アドレス帳用ファイル形式によるGoogle Contact ID予約位置
                                 '現状を比較
-                                If strNIGDValue <> "" Then '連絡先が既に存在する
+                                If strContactID <> "" Then '連絡先が既に存在する
 
                                     ' A line with an ID may repeat a contact already seen under an
                                     ' earlier group. IDs are matched case-insensitively, so that
@@ -1618,7 +1618,7 @@ Module basGoogleContacts
                                         Dim intNowCounter As Integer = 0
                                         Dim bolHitFlg As Boolean = False
                                         For intNowCounter = 0 To ContactValue.Length - 1
-                                            If LCase(ContactValue(intNowCounter).ID) = LCase(strNIGDValue) Then
+                                            If LCase(ContactValue(intNowCounter).ID) = LCase(strContactID) Then
                                                 bolHitFlg = True
                                                 Exit For
                                             End If
@@ -1629,13 +1629,13 @@ Module basGoogleContacts
                                             intACounterOrg = intNowCounter
                                             If "HTTPS://" = Mid(ContactValue(intACounterOrg).ID, 1, 8) Then
                                                 '更新判断項目を初期化
-                                                If "HTTPS://" = Mid(strNIGDValue, 1, 8) Then
+                                                If "HTTPS://" = Mid(strContactID, 1, 8) Then
                                                     bolUpFlg = True
                                                 Else
                                                     bolUpFlg = False
                                                 End If
                                             Else
-                                                If "HTTPS://" = Mid(strNIGDValue, 1, 8) Then
+                                                If "HTTPS://" = Mid(strContactID, 1, 8) Then
                                                     bolUpFlg = True
                                                 Else
                                                     bolUpFlg = False
@@ -1652,7 +1652,7 @@ Module basGoogleContacts
                                         bolUpFlg = True
                                     End If
 
-                                    If "HTTPS://" = Mid(strNIGDValue, 1, 8) Then
+                                    If "HTTPS://" = Mid(strContactID, 1, 8) Then
                                         If ((Not UpDateFlg) And 16) <> 0 Then
                                             UpDateFlg = UpDateFlg Xor 16
                                         End If
@@ -1677,7 +1677,7 @@ Module basGoogleContacts
 
                                         If bolUpFlg Then
 
-                                            .ID = strNIGDValue
+                                            .ID = strContactID
                                             .FullName = ConvTKSPChar(CONVTKSP_MODE.DECODE, arrstrLine(0))
 
                                             .MailAddress = ConvTKSPChar(CONVTKSP_MODE.DECODE, arrstrLine(1))
@@ -1939,8 +1939,8 @@ Module basGoogleContacts
         '更新状況。
         'True=更新あり False=更新なし
 
-        Dim strAddressUpdate As New DateTime
-        Dim strGoogleUpdate As New DateTime
+        Dim dtSavedFileTime As New DateTime
+        Dim dtFileTime As New DateTime
         ErrorFlg = False
         ErrorMessage = ""
 
@@ -1955,7 +1955,7 @@ Module basGoogleContacts
                     Try
                         Dim strDate As String = Nothing
                         .GetValue("PrevAddresssFileUpdateTime", Nothing, strDate)
-                        strAddressUpdate = DateTime.Parse(strDate)
+                        dtSavedFileTime = DateTime.Parse(strDate)
                     Catch ex As Exception
                         InfoErrorLog("GCB:IU PrevAddresssFileUpdateTime except")
 
@@ -1964,10 +1964,10 @@ Module basGoogleContacts
 
                 '前回起動時の値と異なることで更新有りと判断
                 If pclsFS.CheckFile(pstrAddressFileName) Then
-                    strGoogleUpdate = pclsFS.GetFileInfo(pstrAddressFileName, clsFileSystem.GFIII.LastWriteTime)
+                    dtFileTime = pclsFS.GetFileInfo(pstrAddressFileName, clsFileSystem.GFIII.LastWriteTime)
 
                 End If
-                If strAddressUpdate.ToString = strGoogleUpdate.ToString Then
+                If dtSavedFileTime.ToString = dtFileTime.ToString Then
                     Return False 'アドレス帳に更新なし
                 Else
                     Return True 'アドレス帳に更新あり
@@ -1976,10 +1976,10 @@ Module basGoogleContacts
 
             Case IUMode.ForGoogle
                 'Googleに登録された最終更新情報を取得し前回起動時の状況と比較 False=更新なし
-                Dim bolLastGroupDate As DateTime = Nothing
-                Dim bolLastContactDate As DateTime = Nothing
-                Dim bolOldGroupDate As DateTime = Nothing
-                Dim bolOldContactDate As DateTime = Nothing
+                Dim dtLastGroupDate As DateTime = Nothing
+                Dim dtLastContactDate As DateTime = Nothing
+                Dim dtOldGroupDate As DateTime = Nothing
+                Dim dtOldContactDate As DateTime = Nothing
 
                 Dim strNowLastGroupUpdateValue As String = ""
                 Dim strNowLastContactUpdateValue As String = ""
@@ -1987,7 +1987,7 @@ Module basGoogleContacts
                 Dim strOldLastContactUpdateValue As String = ""
 
                 '現状Google登録状況取得
-                If pclsGC.GetGoogleLastDate(bolLastGroupDate, bolLastContactDate, strNowLastGroupUpdateValue, strNowLastContactUpdateValue) = False Then
+                If pclsGC.GetGoogleLastDate(dtLastGroupDate, dtLastContactDate, strNowLastGroupUpdateValue, strNowLastContactUpdateValue) = False Then
                     ' On a failed fetch the function returns False with ErrorFlg set. Callers must
                     ' check ErrorFlg before trusting the False.
                     ErrorFlg = True
@@ -1996,7 +1996,7 @@ Module basGoogleContacts
                     Return False
 
                 End If
-                InfoErrorLog("GCB:IS(N=" & bolLastGroupDate.ToString & "-" & bolLastContactDate.ToString & ")")
+                InfoErrorLog("GCB:IS(N=" & dtLastGroupDate.ToString & "-" & dtLastContactDate.ToString & ")")
                 InfoErrorLog("GCB:IS(N=" & strNowLastGroupUpdateValue & "-" & strNowLastContactUpdateValue & ")")
 
                 '前回起動時の情報取得
@@ -2006,14 +2006,14 @@ Module basGoogleContacts
                     Try
                         Dim strDate As String = Nothing
                         .GetValue("OldGroupUpdateTime", Nothing, strDate)
-                        bolOldGroupDate = DateTime.Parse(strDate)
+                        dtOldGroupDate = DateTime.Parse(strDate)
                     Catch ex As Exception
                         InfoErrorLog("GCB:IS OldGroupUpdateTime except")
                     End Try
                     Try
                         Dim strDate As String = Nothing
                         .GetValue("OldContactUpdateTime", Nothing, strDate)
-                        bolOldContactDate = DateTime.Parse(strDate)
+                        dtOldContactDate = DateTime.Parse(strDate)
                     Catch ex As Exception
                         InfoErrorLog("GCB:IS OldContactUpdateTime except")
                     End Try
@@ -2021,7 +2021,7 @@ Module basGoogleContacts
                     .GetValue("OldContactUpdateID", "", strOldLastContactUpdateValue)
                 End With
 
-                InfoErrorLog("GCB:IS(O=" & bolOldGroupDate.ToString & "-" & bolOldContactDate.ToString & ")")
+                InfoErrorLog("GCB:IS(O=" & dtOldGroupDate.ToString & "-" & dtOldContactDate.ToString & ")")
                 InfoErrorLog("GCB:IS(O=" & strOldLastGroupUpdateValue & "-" & strOldLastContactUpdateValue & ")")
 
                 ' A difference in any of the four saved markers (group ID, group time, contact ID,
@@ -2030,7 +2030,7 @@ Module basGoogleContacts
                     Return True
                 End If
 
-                If Not bolOldGroupDate.ToString = bolLastGroupDate.ToString Then
+                If Not dtOldGroupDate.ToString = dtLastGroupDate.ToString Then
                     Return True
                 End If
 
@@ -2038,7 +2038,7 @@ Module basGoogleContacts
                     Return True
                 End If
 
-                If Not bolOldContactDate.ToString = bolLastContactDate.ToString Then
+                If Not dtOldContactDate.ToString = dtLastContactDate.ToString Then
                     Return True
                 End If
 
@@ -2206,80 +2206,80 @@ Module basGoogleContacts
             End If
             'Google Contactから連絡先情報取得
             Dim chensakiID = TargetContact.ID
-            Dim GoogleConatct As Newtonsoft.Json.Linq.JObject = pclsGC.Retrieve(chensakiID)
+            Dim GoogleContact As Newtonsoft.Json.Linq.JObject = pclsGC.Retrieve(chensakiID)
 
-            If GoogleConatct Is Nothing Then
+            If GoogleContact Is Nothing Then
                 ErrorMessage("指定された連絡先は見つかりませんでした。")
                 Return False
             End If
 
-            Dim GoogleConatctParam As ContactParam
-            GoogleConatctParam = Nothing
-            SetContactParam(GoogleConatct, GoogleConatctParam)
+            Dim GoogleContactParam As ContactParam
+            GoogleContactParam = Nothing
+            SetContactParam(GoogleContact, GoogleContactParam)
 
             Dim bolAnserChangeFlg As Boolean = False
 
             'Google Contact上のデータと現状を比較
 
-            If TargetContact.FullName <> GoogleConatctParam.FullName Then
+            If TargetContact.FullName <> GoogleContactParam.FullName Then
                 NewFullName = TargetContact.FullName
 
                 bolAnserChangeFlg = True
             End If
 
             ' A kana change also resends the full name.
-            If TargetContact.KanaName <> GoogleConatctParam.KanaName Then
+            If TargetContact.KanaName <> GoogleContactParam.KanaName Then
 
                 NewFullName = TargetContact.FullName
                 NewKanaName = TargetContact.KanaName
                 bolAnserChangeFlg = True
             End If
 
-            If TargetContact.MailAddress <> GoogleConatctParam.MailAddress Then
+            If TargetContact.MailAddress <> GoogleContactParam.MailAddress Then
                 NewMailAddress1 = TargetContact.MailAddress
                 bolAnserChangeFlg = True
             End If
 
             ' A change in mail 2 or mail 3 also resends the lower-numbered addresses. Phones are
             ' handled the same way below.
-            If TargetContact.MailAddress2 <> GoogleConatctParam.MailAddress2 Then
+            If TargetContact.MailAddress2 <> GoogleContactParam.MailAddress2 Then
                 NewMailAddress1 = TargetContact.MailAddress
                 NewMailAddress2 = TargetContact.MailAddress2
                 bolAnserChangeFlg = True
             End If
 
-            If TargetContact.MailAddress3 <> GoogleConatctParam.MailAddress3 Then
+            If TargetContact.MailAddress3 <> GoogleContactParam.MailAddress3 Then
                 NewMailAddress1 = TargetContact.MailAddress
                 NewMailAddress2 = TargetContact.MailAddress2
                 NewMailAddress3 = TargetContact.MailAddress3
                 bolAnserChangeFlg = True
             End If
 
-            If TargetContact.PhoneNo <> GoogleConatctParam.PhoneNo Then
+            If TargetContact.PhoneNo <> GoogleContactParam.PhoneNo Then
                 NewPhone1 = TargetContact.PhoneNo
                 bolAnserChangeFlg = True
             End If
 
-            If TargetContact.PhoneNo2 <> GoogleConatctParam.PhoneNo2 Then
+            If TargetContact.PhoneNo2 <> GoogleContactParam.PhoneNo2 Then
                 NewPhone1 = TargetContact.PhoneNo
                 NewPhone2 = TargetContact.PhoneNo2
                 bolAnserChangeFlg = True
             End If
 
-            If TargetContact.PhoneNo3 <> GoogleConatctParam.PhoneNo3 Then
+            If TargetContact.PhoneNo3 <> GoogleContactParam.PhoneNo3 Then
                 NewPhone1 = TargetContact.PhoneNo
                 NewPhone2 = TargetContact.PhoneNo2
                 NewPhone3 = TargetContact.PhoneNo3
                 bolAnserChangeFlg = True
             End If
 
-            If TargetContact.Address <> GoogleConatctParam.Address Then
+            If TargetContact.Address <> GoogleContactParam.Address Then
                 NewAddress = TargetContact.Address
                 bolAnserChangeFlg = True
             End If
 
             ' Only the first group is compared, and both sides must have at least one group entry.
-            If TargetContact.Group(0).ID <> GoogleConatctParam.Group(0).ID Then
+            If TargetContact.Group(0).ID <> GoogleContactParam.Group(0).ID Then
                 NewID = TargetContact.Group(0).ID
                 bolAnserChangeFlg = True
 

@@ -37,7 +37,7 @@ Public Class clsTuruKame
 
     Private mstrErrorMessage As String = ""
 
-    Private mbolDMDFlg As Boolean = False
+    Private mbolCMDErrorFlg As Boolean = False
 
 #End Region
 
@@ -108,11 +108,11 @@ Public Class clsTuruKame
 
             If InStr(1, strCaption, "秀丸メール", vbTextCompare) <> 0 Then
 
-                Dim lngShuhaHandle As Integer
+                Dim lngSplitHandle As Integer
 
-                lngShuhaHandle = FindWindowEx(lngGetHandle, 0, "TuruKameSplit", "")
+                lngSplitHandle = FindWindowEx(lngGetHandle, 0, "TuruKameSplit", "")
 
-                If lngShuhaHandle <> 0 Then
+                If lngSplitHandle <> 0 Then
 
                     Dim lngPopupHandle As Integer
 
@@ -329,7 +329,7 @@ Public Class clsTuruKame
         strCaption = GetWindowTitle(DlgHandle)
         If strCaption <> "" Then
             If InStr(1, strCaption, "コマンドラインの処理が実行できません", vbTextCompare) <> 0 Then
-                mbolDMDFlg = True
+                mbolCMDErrorFlg = True
                 ' Returning False stops EnumChildWindows once the error text is found.
                 Return False
             End If
@@ -359,9 +359,9 @@ Public Class clsTuruKame
 
                 ' Reset before each enumeration so a flag set for an earlier dialog is not counted
                 ' again.
-                mbolDMDFlg = False
+                mbolCMDErrorFlg = False
                 EnumChildWindows(lngDialogHandle2, AddressOf CheckCMDErrorDlg, 0)
-                If mbolDMDFlg = True Then
+                If mbolCMDErrorFlg = True Then
                     SetForegroundWindow(lngDialogHandle2)
                     Call System.Windows.Forms.Application.DoEvents()
                     SendMessage(lngDialogHandle2, WM_CLOSE, 0, 0)
@@ -570,7 +570,7 @@ Public Class clsTuruKame
         Return lngFound2 - 1
 
     End Function
-    Public ReadOnly Property DefalutUser() As String
+    Public ReadOnly Property DefaultUser() As String
         Get
             Dim result As String = ""
 
