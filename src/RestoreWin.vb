@@ -49,8 +49,6 @@ Public Class RestoreWin
 
     'ロード時
     Private Sub RestoreWin_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Dim pclsLCL As clsControl = pclsCTL
-
         Me.Text = "外部アドレス帳用ファイルをバックアップから復元"
         Dim ScaleRate As Double
         ScaleRate = 1
@@ -59,32 +57,30 @@ Public Class RestoreWin
         If ScaleLabel.Width <> 60 Then
             ScaleRate = ScaleLabel.Width / 60
         End If
-        pclsLCL.SIZEPARAM = ScaleRate
-        Me.Width = 460 * pclsLCL.SIZEPARAM
-        Me.Height = 250 * pclsLCL.SIZEPARAM
+        pclsCTL.SIZEPARAM = ScaleRate
+        Me.Width = 460 * pclsCTL.SIZEPARAM
+        Me.Height = 250 * pclsCTL.SIZEPARAM
 
         'ボタンサイズ
         Dim objTemp As Object
         For Each objTemp In Me.Controls
             If TypeOf objTemp Is Button Then
                 With CType(objTemp, Button)
-                    .Height = pclsLCL.BUTTONHEIGHT
-                    .Width = pclsLCL.BUTTONWIDTH
+                    .Height = pclsCTL.BUTTONHEIGHT
+                    .Width = pclsCTL.BUTTONWIDTH
                 End With
             End If
         Next
         'コントロール位置
-        pclsLCL.Move(Label1, pclsLCL.FORMMARGIN, pclsLCL.FORMMARGIN, -1, -1)
+        pclsCTL.Move(Label1, pclsCTL.FORMMARGIN, pclsCTL.FORMMARGIN, -1, -1)
         ' Buttons are placed right to left from HelpKey at the bottom-right corner, each one gap
         ' left of the next.
-        pclsLCL.Move(HelpKey, ClientRectangle.Width - (pclsLCL.FORMMARGIN + HelpKey.Width), ClientRectangle.Height - (pclsLCL.FORMMARGIN + HelpKey.Height), -1, -1)
-        pclsLCL.Move(CloseKey, HelpKey.Left - (CloseKey.Width + pclsLCL.FORMMARGIN_H), HelpKey.Top, -1, -1)
-        pclsLCL.Move(PreKey, CloseKey.Left - (PreKey.Width + pclsLCL.FORMMARGIN_H), CloseKey.Top, -1, -1)
-        pclsLCL.Move(OkKey, PreKey.Left - (OkKey.Width + pclsLCL.FORMMARGIN_H), PreKey.Top, -1, -1)
+        pclsCTL.Move(HelpKey, ClientRectangle.Width - (pclsCTL.FORMMARGIN + HelpKey.Width), ClientRectangle.Height - (pclsCTL.FORMMARGIN + HelpKey.Height), -1, -1)
+        pclsCTL.Move(CloseKey, HelpKey.Left - (CloseKey.Width + pclsCTL.FORMMARGIN_H), HelpKey.Top, -1, -1)
+        pclsCTL.Move(PreKey, CloseKey.Left - (PreKey.Width + pclsCTL.FORMMARGIN_H), CloseKey.Top, -1, -1)
+        pclsCTL.Move(OkKey, PreKey.Left - (OkKey.Width + pclsCTL.FORMMARGIN_H), PreKey.Top, -1, -1)
 
-        pclsLCL.Move(BackupView, Label1.Left, Label1.Top + Label1.Height + pclsLCL.FORMMARGIN_H, ClientRectangle.Width - pclsLCL.FORMMARGIN_W, (OkKey.Top) - (Label1.Top + Label1.Height + pclsLCL.FORMMARGIN))
-
-        pclsLCL = Nothing
+        pclsCTL.Move(BackupView, Label1.Left, Label1.Top + Label1.Height + pclsCTL.FORMMARGIN_H, ClientRectangle.Width - pclsCTL.FORMMARGIN_W, (OkKey.Top) - (Label1.Top + Label1.Height + pclsCTL.FORMMARGIN))
 
         '一覧の初期化
         Dummy.Text = "2012年12月22日 23時55分55秒"

@@ -53,7 +53,7 @@ Module basGoogleContacts
                 ntEncode = System.Text.Encoding.GetEncoding(clsFileSystem.FILEENCODETYPE.SHIFTJIS)
             End If
 
-            arrstrData = Split(pclsFS.TextFileReadAll(TargetFileName, ntEncode.CodePage), vbCrLf).ToArray
+            arrstrData = Split(pclsFS.TextFileReadAll(TargetFileName, ntEncode.CodePage), vbCrLf)
             InfoErrorLog("SFGP(End SplitBuffer)")
             If arrstrData Is Nothing Then
                 Return 0
@@ -324,7 +324,7 @@ Module basGoogleContacts
             For intGroupCnt = 0 To Groups - 1
                 If strGroupID(intGroupCnt) Is Nothing Then
                 Else
-                    strSaveBuffer &= "G1 " & strGroupTitle(intGroupCnt).Replace(vbLf, "") & vbTab & GetGroupSortInfo(GroupSortInfo, strGroupID(intGroupCnt)) & vbTab & (strGroupID(intGroupCnt)) & vbCrLf '呼び出し名格納
+                    strSaveBuffer &= "G1 " & strGroupTitle(intGroupCnt).Replace(vbLf, "") & vbTab & GetGroupSortInfo(GroupSortInfo, strGroupID(intGroupCnt)) & vbTab & strGroupID(intGroupCnt) & vbCrLf '呼び出し名格納
 
                     If Not (strGroupContactLine(intGroupCnt) = "") Then '連絡先グループに連絡先あり
                         strSaveBuffer = strSaveBuffer & strGroupContactLine(intGroupCnt)
@@ -338,7 +338,7 @@ Module basGoogleContacts
             CheckSyncFlg(False)
 
             '成功
-            Buffer = strSaveBuffer.ToString
+            Buffer = strSaveBuffer
             Return True
 
         Catch ex As Exception
@@ -1484,7 +1484,7 @@ Module basGoogleContacts
             End If
 
             Dim arrstrData() As String
-            arrstrData = Split(pclsFS.TextFileReadAll(TargetFileName, ntEncode.CodePage), vbCrLf).ToArray
+            arrstrData = Split(pclsFS.TextFileReadAll(TargetFileName, ntEncode.CodePage), vbCrLf)
             InfoErrorLog("SFCP(End SplitBuffer)")
             If arrstrData Is Nothing Then Return 0
             If arrstrData.Length < 1 Then Return 0
@@ -2205,8 +2205,7 @@ Module basGoogleContacts
 
             End If
             'Google Contactから連絡先情報取得
-            Dim chensakiID = TargetContact.ID
-            Dim GoogleContact As Newtonsoft.Json.Linq.JObject = pclsGC.Retrieve(chensakiID)
+            Dim GoogleContact As Newtonsoft.Json.Linq.JObject = pclsGC.Retrieve(TargetContact.ID)
 
             If GoogleContact Is Nothing Then
                 ErrorMessage("指定された連絡先は見つかりませんでした。")
@@ -2288,7 +2287,7 @@ Module basGoogleContacts
             '更新を行う
             If bolAnserChangeFlg = True Then
                 InfoErrorLog("UC2 Start " & TargetContact.ID)
-                Dim updateGoogleContactResults As Newtonsoft.Json.Linq.JObject = pclsGC.UpdateContact(chensakiID, NewFullName, NewKanaName, NewMailAddress1, NewMailAddress2, NewMailAddress3, NewPhone1, NewPhone2, NewPhone3, NewAddress, NewID)
+                Dim updateGoogleContactResults As Newtonsoft.Json.Linq.JObject = pclsGC.UpdateContact(TargetContact.ID, NewFullName, NewKanaName, NewMailAddress1, NewMailAddress2, NewMailAddress3, NewPhone1, NewPhone2, NewPhone3, NewAddress, NewID)
 
                 If updateGoogleContactResults Is Nothing Then
                     ErrorMessage("連絡先の変更に失敗しました。")
