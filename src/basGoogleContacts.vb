@@ -1158,10 +1158,10 @@ Module basGoogleContacts
                                     Dim TitleNameDifference = False
                                     For Each group As JObject In pobjGroupFeed
 
-                                        Dim idInFile As String = CStr(group.SelectToken("resourceName"))
-                                        idInFile = pclsGC.AddIDHttp(idInFile)
+                                        Dim idInFeed As String = CStr(group.SelectToken("resourceName"))
+                                        idInFeed = pclsGC.AddIDHttp(idInFeed)
 
-                                        If idInFile = idInUrl Then
+                                        If idInFeed = idInUrl Then
                                             If CStr(group.SelectToken("formattedName")) = Groups(intCounter).Title Then
                                                 Exit For
 
